@@ -218,7 +218,7 @@ Module Module1
         ByteArray(s + asc52) = 0
     End Sub
 
-    Delegate Sub WriteCallback(ByVal Itemhandle As Int32, ByRef newValue As Object, ByRef DeviceErrInt As Int32)
+    Delegate Sub WriteCallback(ByVal Itemhandle As Int32, <MarshalAs(UnmanagedType.Struct)> ByRef newValue As Object, ByRef DeviceErrInt As Int32)
 
     '回调函数申明
     '该回调函数会在客户端有效写入时被自动触发
@@ -247,7 +247,7 @@ Module Module1
         Dim SysStatus As Boolean
 
         Dim BoolTimestamp As Double
-        SysStatus = OPC_Server_Net.Module2.ConvertVBDateToFileTime1(Now, BoolTimestamp)
+        SysStatus = OPC_Server_Net.Module2.ConvertVBDateToFileTime1(Now.ToOADate, BoolTimestamp)
 
         If SysStatus = False Then
             Return False

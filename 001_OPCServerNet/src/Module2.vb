@@ -56,13 +56,13 @@ Module Module2
     'C++  extern int    CreateTag(char *Name, VARIANT Value, short InitialQuality, 
     '                    int  IsWritable) ;
     Declare Function CreateTag Lib "WtOPCSvr" Alias "_CreateTag@28" (ByRef Name As Byte, _
-        ByVal Value As Object, ByVal InitialQuality As Int16, ByVal IsWritable As Int32) _
+        <MarshalAs(UnmanagedType.Struct)> ByVal Value As Object, ByVal InitialQuality As Int16, ByVal IsWritable As Int32) _
         As Int32
 
     'C++   extern int    UpdateTag(int  TagHandle,  VARIANT Value, 
     '                  short Quality) ;
     Declare Function UpdateTag Lib "WtOPCSvr" Alias "_UpdateTag@24" (ByVal TagHandle As Int32, _
-        ByVal Value As Object, ByVal Quality As Int16) As Int32
+        <MarshalAs(UnmanagedType.Struct)> ByVal Value As Object, ByVal Quality As Int16) As Int32
 
     'C++exfern int UpdateTagWithTimeStamp(int TagHandle, VARIANT Value,
     '                          short Quality,double Timestamp);
@@ -116,7 +116,7 @@ Module Module2
     Declare Function RefreshAllClients Lib "WtOPCSvr" Alias "_RefreshAllClients@0" () As Int32
 
     'C++ extern int ConvertVBDateToFileTime1 (DATE VBDate, FILETIME *Timestamp) ;
-    Declare Function ConvertVBDateToFileTime1 Lib "WtOPCSvr" Alias "_ConvertVBDateToFileTime1@8" (ByRef VBDate As Date, _
+    Declare Function ConvertVBDateToFileTime1 Lib "WtOPCSvr" Alias "_ConvertVBDateToFileTime1@8" (ByRef VBDate As Double, _
             ByRef Timestamp As Double) As Int32
     'C++  extern int ConvertFileTimeToVBDate1 (FILETIME *Timestamp, DATE VBDate) ;
     Declare Function ConvertFileTimeToVBDate1 Lib "WtOPCSvr" Alias "_ConvertFileTimeToVBDate1@8" (ByRef Timestamp As Double, _

@@ -69,11 +69,10 @@ Public Class frmMain
         Opera(3) = "Server Status"
         Call Para_Load()
         Call Para_Disp()
-        Timer1.Enabled = True
 
         ' These byte buffers are filled once here, and their first element is passed to the server
         ' library calls.
-        GUIDToByte("8C33369A-1B02-43B4-9CDB-53779224DFB9", GUID)
+        GUIDToByte("{8C33369A-1B02-43B4-9CDB-53779224DFB9}", GUID)
         StringToByte("Easy OPC Server", SvrName)
         StringToByte("Easy OPC Server", SvrDesc)
         StringToByte(Application.ExecutablePath, ExePath)
@@ -136,6 +135,7 @@ Public Class frmMain
         If b = False Then Exit Sub
         b = Fill_GrdData()
         If b = False Then Exit Sub
+        Timer1.Enabled = True
         Call Para_Save()
         CommError = 0
         timPlcComm.Start()
