@@ -454,6 +454,8 @@ Public Class frmMain
         Call Update_GrdData()
         If (SysReg = True) And (SysRun = True) Then
             If CommError > 0 Then
+                ' The first connection error stops polling, and the operator must press Run again.
+                Call butStop_Click(Nothing, Nothing)
                 PlcStatusLabel.Text = "Connection Error!"
                 PlcStatusLabel.ForeColor = Color.Red
                 If (SysStatus >= 0) Then
@@ -462,8 +464,6 @@ Public Class frmMain
                 ' TagHandle(TotalCount) is the status tag. After a connection error, clients see
                 ' -1 here, or a negative code that was already set.
                 b = UpdateTag(TagHandle(TotalCount), SysStatus, &HC0)
-                ' The first connection error stops polling, and the operator must press Run again.
-                Call butStop_Click(Nothing, Nothing)
             Else
                 PlcStatusLabel.ForeColor = Color.Blue
                 PlcStatusLabel.Text = "OPCSYS"
