@@ -223,7 +223,7 @@ Public Class frmMain
         End If
         WriteCnt = Val(txtWriteCnt.Text)
         If (WriteCnt <= 0) Or (WriteCnt > 200) Then
-            MsgBox("Read Count Error，1 ~ 200", MsgBoxStyle.Exclamation, "AddNewTag")
+            MsgBox("Write Count Error，1 ~ 200", MsgBoxStyle.Exclamation, "AddNewTag")
             Return False
         End If
 
@@ -435,7 +435,7 @@ Public Class frmMain
         If WriteCount > 0 Then
             txtWriteCnt.Text = WriteCount
         End If
-        If MemoryArea > 1 Then
+        If MemoryArea > 0 Then
             cmbDataArea.SelectedIndex = MemoryArea - 1
         End If
         If AutoRun <> 0 Then

@@ -58,8 +58,7 @@ Public Class PlcCycleTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Form.Dispose()
-        SysRun = False
+        CleanUp(Form)
         Plc.Stop()
     End Sub
 

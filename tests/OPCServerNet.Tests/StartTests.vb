@@ -12,12 +12,13 @@ Public Class StartTests
         Assert.Equal("1", Form.txtWriteCnt.Text)
         Assert.Equal("192.168.249.1", Form.txtRemoteIP.Text)
         Assert.Equal("EM", Form.cmbDataArea.Text)
+        Assert.True(Form.chkAutoRun.Checked)
         Assert.False(SysReg)
         ' Timer1 reads the tag arrays, which exist only after Run.
         Pump(Function() False, 1200)
         Assert.False(Form.Timer1.Enabled)
         Assert.False(Form.IsDisposed)
-        Form.Dispose()
+        CleanUp(Form)
     End Sub
 
     <Fact>
@@ -29,7 +30,7 @@ Public Class StartTests
         Assert.Equal("{8C33369A-1B02-43B4-9CDB-53779224DFB9}", Clsid.ToString())
         Assert.Equal("Easy OPC Server", Name.ToString())
         Assert.Equal(Application.ExecutablePath, ExePath.ToString())
-        Form.Dispose()
+        CleanUp(Form)
     End Sub
 
 End Class

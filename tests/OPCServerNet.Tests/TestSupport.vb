@@ -18,6 +18,22 @@ Module TestSupport
     End Property
 
     ''' <summary>
+    ''' Under the test host, Application.StartupPath is the test host's folder, not this one: the
+    ''' program's Tray.ico is put there for a test and taken away with Config.ini after it.
+    ''' </summary>
+    Sub PutTrayIcon()
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tray.ico"), Application.StartupPath + "\Tray.ico", True)
+    End Sub
+
+    Sub CleanUp(ByVal Form As frmMain)
+        If TagHandle IsNot Nothing Then Form.Tag_Remove(0, TotalCount + 1)
+        Form.Dispose()
+        SysRun = False
+        IO.File.Delete(ConfigPath)
+        IO.File.Delete(Application.StartupPath + "\Tray.ico")
+    End Sub
+
+    ''' <summary>
     ''' Handles the window's messages until Done holds or Ms have passed; returns Done.
     ''' </summary>
     Function Pump(ByVal Done As Func(Of Boolean), Optional ByVal Ms As Integer = 5000) As Boolean
@@ -52,7 +68,7 @@ Module TestSupport
         LocalIP = Nothing : LocalPort = 0 : RemoteIP = Nothing : RemotePort = Nothing
         ReadAdd = 0 : ReadCount = 0 : WriteAdd = 0 : WriteCount = 0
         MemoryArea = 0 : AutoRun = 0
-        TagOpera = Nothing
+        TagOpera = Nothing : TagHandle = Nothing : TotalCount = 0
         If Fresh Then IO.File.Delete(ConfigPath)
         Dim Form As New frmMain()
         Form.Show()
@@ -76,17 +92,17 @@ Module TestSupport
     ''' any.
     ''' </summary>
     Function Run(ByVal Form As frmMain, ByVal PlcPort As Integer, ByVal ReadAdd As String, ByVal ReadCnt As String, _
-                 ByVal WriteAdd As String, ByVal WriteCnt As String, Optional ByVal Area As Integer = 0) As String
+                 ByVal WriteAdd As String, ByVal WriteCnt As String, Optional ByVal Area As Integer = 0, _
+                 Optional ByVal PlcIP As String = "127.0.0.1") As String
         Form.txtLocalIP.Text = "127.0.0.1"
         Form.txtLocalPort.Text = "0"
-        Form.txtRemoteIP.Text = "127.0.0.1"
+        Form.txtRemoteIP.Text = PlcIP
         Form.txtRemotePort.Text = CStr(PlcPort)
         Form.txtReadAdd.Text = ReadAdd
         Form.txtReadCnt.Text = ReadCnt
         Form.txtWriteAdd.Text = WriteAdd
         Form.txtWriteCnt.Text = WriteCnt
         Form.cmbDataArea.SelectedIndex = Area
-        Form.chkAutoRun.Checked = False
         Return MsgBoxText(Sub() CallPrivate(Form, "butStart_Click", Nothing, EventArgs.Empty))
     End Function
 
