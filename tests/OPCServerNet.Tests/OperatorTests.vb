@@ -3,11 +3,7 @@
 ''' client's write, Commit, the tray and Exit, beginning behind the licence check.
 ''' </summary>
 Public Class OperatorTests
-    Implements IDisposable
-
-    Private ReadOnly Plc As New FinsPlc.PlcServer()
-    Private ReadOnly Port As Integer = Plc.Start(0)
-    Private Form As frmMain = StartBehindLicence()
+    Inherits PlcAndFormTest
 
     <Fact>
     Public Sub RunMakesTheTagsAndLocksTheSettings()
@@ -113,11 +109,6 @@ Public Class OperatorTests
         Assert.Equal(0, ClientReadRegistration(New StringBuilder(64), New StringBuilder(64), New StringBuilder(64), New StringBuilder(64), 64))
         Assert.Null(ReadTag("DM00010"))
         Assert.Null(ReadTag("DM00020"))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CleanUp(Form)
-        Plc.Stop()
     End Sub
 
 End Class

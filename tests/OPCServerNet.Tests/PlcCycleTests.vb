@@ -3,11 +3,7 @@
 ''' beginning behind the licence check.
 ''' </summary>
 Public Class PlcCycleTests
-    Implements IDisposable
-
-    Private ReadOnly Plc As New FinsPlc.PlcServer()
-    Private ReadOnly Port As Integer = Plc.Start(0)
-    Private ReadOnly Form As frmMain = StartBehindLicence()
+    Inherits PlcAndFormTest
 
     <Fact>
     Public Sub PollingServesPlcWordsToClientsAndWritesTagsToThePlc()
@@ -55,11 +51,6 @@ Public Class PlcCycleTests
         Assert.False(SysRun)
         ' The cycle writes only after a good read.
         Assert.Equal(0S, PlcWords(Port, 20, 1)(0))
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CleanUp(Form)
-        Plc.Stop()
     End Sub
 
 End Class

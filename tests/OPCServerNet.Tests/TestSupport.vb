@@ -151,3 +151,20 @@ Module TestSupport
     End Function
 
 End Module
+
+''' <summary>
+''' A test's own PLC stand-in and main window, started behind the licence check and taken away after it.
+''' </summary>
+Public MustInherit Class PlcAndFormTest
+    Implements IDisposable
+
+    Protected ReadOnly Plc As New FinsPlc.PlcServer()
+    Protected ReadOnly Port As Integer = Plc.Start(0)
+    Protected Form As frmMain = StartBehindLicence()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CleanUp(Form)
+        Plc.Stop()
+    End Sub
+
+End Class
