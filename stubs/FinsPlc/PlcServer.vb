@@ -6,7 +6,7 @@
 ''' </summary>
 Public Class PlcServer
 
-    Public Const Words As Integer = 32768
+    Private Const Words As Integer = 32768
     Private Const ServerNode As Byte = 1
 
     Private ReadOnly Memory As New Dictionary(Of Byte, Short()) From {

@@ -13,13 +13,11 @@
 
 #define VT_I2 2
 #define VT_I4 3
-#define VT_R8 5
-#define VT_BOOL 11
 
 /* The VARIANT that Mono passes for an Object marshalled as UnmanagedType.Struct. */
 typedef struct {
     unsigned short vt, reserved1, reserved2, reserved3;
-    union { short iVal; int lVal; double dblVal; long long llVal; } u;
+    union { short iVal; int lVal; long long llVal; } u;
     void *record;
 } VARIANT;
 
@@ -222,9 +220,8 @@ int ClientReadTag(char *name, double *value, short *quality)
     tag = FindName(name);
     if (tag) {
         switch (tag->value.vt) {
-        case VT_I2: case VT_BOOL: *value = tag->value.u.iVal; break;
+        case VT_I2: *value = tag->value.u.iVal; break;
         case VT_I4: *value = tag->value.u.lVal; break;
-        case VT_R8: *value = tag->value.u.dblVal; break;
         default: *value = 0;
         }
         *quality = tag->quality;
