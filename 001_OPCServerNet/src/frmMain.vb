@@ -150,6 +150,8 @@ Public Class frmMain
         SysRun = False
         grpPara.Enabled = True
         timPlcComm.Stop()
+        PlcConnection.Close()
+        PlcLink = False
         tolServer.Text = "OPCSYS"
         PlcStatusLabel.ForeColor = Color.Blue
         PlcStatusLabel.Text = "OPCSYS"

@@ -53,10 +53,16 @@ Public Class OperatorTests
     <Fact>
     Public Sub StopEndsTheCycleAndUnlocksTheSettings()
         Assert.Equal("", Run(Form, Port, "10", "1", "20", "1"))
+        Assert.True(Pump(Function() PlcLink))
         CallPrivate(Form, "butStop_Click", Nothing, EventArgs.Empty)
         Assert.False(timPlcComm.Enabled)
         Assert.False(SysRun)
         Assert.True(Form.grpPara.Enabled)
+
+        ' The next Run links with the PLC that the Setting tab now names, where nothing listens.
+        Assert.Equal("", Run(Form, ClosedPort(), "10", "1", "20", "1"))
+        Assert.True(Pump(Function() Form.PlcStatusLabel.Text = "Connection Error!"))
+        Assert.False(SysRun)
     End Sub
 
     <Fact>

@@ -30,12 +30,7 @@ Public Class PlcCycleTests
 
     <Fact>
     Public Sub NoPlcShowsAConnectionErrorAndStops()
-        Dim Nobody As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Nobody.Start()
-        Dim Closed As Integer = CType(Nobody.LocalEndpoint, Net.IPEndPoint).Port
-        Nobody.Stop()
-
-        Assert.Equal("", Run(Form, Closed, "10", "3", "20", "2"))
+        Assert.Equal("", Run(Form, ClosedPort(), "10", "3", "20", "2"))
         Assert.True(Pump(Function() Form.PlcStatusLabel.Text = "Connection Error!"))
         Assert.Equal(-1.0, ReadTag("OperaCount"))
         Assert.False(SysRun)

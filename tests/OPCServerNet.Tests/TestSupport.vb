@@ -139,6 +139,17 @@ Module TestSupport
     End Function
 
     ''' <summary>
+    ''' A port on this machine where nothing listens.
+    ''' </summary>
+    Function ClosedPort() As Integer
+        Dim Nobody As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Nobody.Start()
+        Dim Closed As Integer = CType(Nobody.LocalEndpoint, Net.IPEndPoint).Port
+        Nobody.Stop()
+        Return Closed
+    End Function
+
+    ''' <summary>
     ''' Reads Count words of DM from the PLC stand-in through a FINSTCP link of the test's own.
     ''' </summary>
     Function PlcWords(ByVal Port As Integer, ByVal Address As Short, ByVal Count As Short) As Short()
