@@ -38,10 +38,9 @@ static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
 static Tag *tags;
 static int tagCount, tagSpace, lastHandle;
 
-static char serverClsid[40], serverName[256], serverDescr[256], serverPath[1024], vendorInfo[256];
-static int registered, serverRate, clientConnections;
+static char serverClsid[40], serverName[256], serverDescr[256], serverPath[1024];
+static int registered, clientConnections;
 static WriteCallback writeCallback;
-static UnknownItemCallback unknownItemCallback;
 
 static void CopyText(char *dest, const char *source, size_t size)
 {
@@ -104,22 +103,23 @@ int UnregisterServer(unsigned char *clsid, char *name)
     return done;
 }
 
+/* The vendor text, the update rate and unknown items are not kept: nothing reads them. */
 int SetVendorInfo(char *info)
 {
-    CopyText(vendorInfo, info, sizeof vendorInfo);
+    (void)info;
     return 1;
 }
 
 int InitWTOPCsvr(unsigned char *clsid, int rate)
 {
     (void)clsid;
-    serverRate = rate;
+    (void)rate;
     return 1;
 }
 
 int ResetServerRate(int rate)
 {
-    serverRate = rate;
+    (void)rate;
     return 1;
 }
 
@@ -132,7 +132,7 @@ int EnableWriteNotification(WriteCallback callback, int convertToNative)
 
 int EnableUnknownItemNotification(UnknownItemCallback callback)
 {
-    unknownItemCallback = callback;
+    (void)callback;
     return 1;
 }
 
@@ -231,7 +231,7 @@ int ClientReadTag(char *name, double *value, short *quality)
 }
 
 /* Writes a tag by name: the program's write callback takes the value and sets the device error
- * returned here; with no callback the tag takes the value itself. -1: unknown or read-only tag. */
+ * returned here. -1: unknown or read-only tag. */
 int ClientWriteTag(char *name, VARIANT value)
 {
     Tag *tag;
@@ -239,10 +239,9 @@ int ClientWriteTag(char *name, VARIANT value)
     pthread_mutex_lock(&lock);
     tag = FindName(name);
     handle = tag && tag->writable ? tag->handle : 0;
-    if (handle && !writeCallback) tag->value = value;
     pthread_mutex_unlock(&lock);
     if (!handle) return -1;
-    if (writeCallback) writeCallback(handle, &value, &deviceError);
+    writeCallback(handle, &value, &deviceError);
     return deviceError;
 }
 
