@@ -28,7 +28,7 @@ Public Class StartTests
         Dim Descr As New StringBuilder(1024), ExePath As New StringBuilder(1024)
         Assert.Equal(1, ClientReadRegistration(Clsid, Name, Descr, ExePath, 1024))
         Assert.Equal("{8C33369A-1B02-43B4-9CDB-53779224DFB9}", Clsid.ToString())
-        Assert.Equal("Easy OPC Server", Name.ToString())
+        Assert.Equal(Form.Text, Name.ToString())
         Assert.Equal(Application.ExecutablePath, ExePath.ToString())
         CleanUp(Form)
     End Sub
