@@ -53,8 +53,8 @@ Module Module1
     '---------------------------------------------------------------------------------
 
     '复制内存地址
-    Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef dest As IntPtr, _
-                                        ByRef source As IntPtr, _
+    Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef dest As Byte, _
+                                        ByRef source As Byte, _
                                         ByVal numbytes As Integer)
 
     '获取Windows开机后的通行时间函数

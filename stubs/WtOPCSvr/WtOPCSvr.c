@@ -41,6 +41,7 @@ static int tagCount, tagSpace, lastHandle;
 static char serverClsid[40], serverName[256], serverDescr[256], serverPath[1024];
 static int registered, clientConnections;
 static WriteCallback writeCallback;
+static UnknownItemCallback unknownItemCallback;
 
 static void CopyText(char *dest, const char *source, size_t size)
 {
@@ -103,7 +104,7 @@ int UnregisterServer(unsigned char *clsid, char *name)
     return done;
 }
 
-/* The vendor text, the update rate and unknown items are not kept: nothing reads them. */
+/* The vendor text and the update rate are not kept: nothing reads them. */
 int SetVendorInfo(char *info)
 {
     (void)info;
@@ -132,7 +133,7 @@ int EnableWriteNotification(WriteCallback callback, int convertToNative)
 
 int EnableUnknownItemNotification(UnknownItemCallback callback)
 {
-    (void)callback;
+    unknownItemCallback = callback;
     return 1;
 }
 
@@ -243,6 +244,25 @@ int ClientWriteTag(char *name, VARIANT value)
     if (!handle) return -1;
     writeCallback(handle, &value, &deviceError);
     return deviceError;
+}
+
+/* Adds an item as a client would: one that the server lacks goes to the program's unknown-item
+ * callback, its path and name in buffers of 100 bytes. Returns whether the server then has it. */
+int ClientAddItem(char *path, char *item)
+{
+    char pathBuffer[100], itemBuffer[100];
+    int found;
+    pthread_mutex_lock(&lock);
+    found = FindName(item) != NULL;
+    pthread_mutex_unlock(&lock);
+    if (found || !unknownItemCallback) return found;
+    CopyText(pathBuffer, path, sizeof pathBuffer);
+    CopyText(itemBuffer, item, sizeof itemBuffer);
+    unknownItemCallback(pathBuffer, itemBuffer);
+    pthread_mutex_lock(&lock);
+    found = FindName(item) != NULL;
+    pthread_mutex_unlock(&lock);
+    return found;
 }
 
 /* Copies the registration record into four buffers of the given size; returns 0 when none. */

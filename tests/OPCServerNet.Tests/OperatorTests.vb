@@ -91,6 +91,13 @@ Public Class OperatorTests
     End Sub
 
     <Fact>
+    Public Sub AClientsUnknownItemLeavesTheServerRunning()
+        Assert.Equal("", Run(Form, Port, "10", "1", "20", "1"))
+        Assert.Equal(0, ClientAddItem("Plant", "DM09999"))
+        Assert.True(SysRun)
+    End Sub
+
+    <Fact>
     Public Sub TrayRestoreCloseBoxAndExit()
         PutTrayIcon()
         Assert.Equal("", Run(Form, Port, "10", "1", "20", "1"))

@@ -8,6 +8,7 @@ Module TestSupport
     Declare Function ClientDisconnect Lib "WtOPCSvr" () As Int32
     Declare Function ClientReadTag Lib "WtOPCSvr" (ByVal Name As String, ByRef Value As Double, ByRef Quality As Int16) As Int32
     Declare Function ClientWriteTag Lib "WtOPCSvr" (ByVal Name As String, <MarshalAs(UnmanagedType.Struct)> ByVal Value As Object) As Int32
+    Declare Function ClientAddItem Lib "WtOPCSvr" (ByVal Path As String, ByVal Item As String) As Int32
     Declare Function ClientReadRegistration Lib "WtOPCSvr" (ByVal Clsid As StringBuilder, ByVal Name As StringBuilder, _
         ByVal Descr As StringBuilder, ByVal ExePath As StringBuilder, ByVal Size As Int32) As Int32
 
