@@ -58,7 +58,7 @@ Module Module1
                                         ByVal numbytes As Integer)
 
     '获取Windows开机后的通行时间函数
-    Declare Function timeGetTime Lib "winmm.dll" () As Long
+    Declare Function timeGetTime Lib "winmm.dll" () As UInt32
 
     'FINS通信外围模块定时器超时后执行方法，进行通信
     '---------------------------------------------------------------------------------------------
@@ -231,9 +231,15 @@ Module Module1
                 If TagOpera(i) <> 2 Then Exit Sub
 
                 '将客户写入值，不能由要求OPCserver直接写入，要求写的是缓冲区内的变量名
-                PlcValues(i) = newValue
+                Try
+                    PlcValues(i) = newValue
+                Catch ex As Exception
+                    ' A value that is no number, or lies past a word's range, is refused.
+                    DeviceErrInt = ex.HResult
+                    Exit Sub
+                End Try
                 ' Echoes the stored value back to the tag with quality 192, which is OPC Good.
-                DeviceErrInt = OPC_Server_Net.Module2.UpdateTag(TagHandle(i), PlcValues(i), 192)
+                OPC_Server_Net.Module2.UpdateTag(TagHandle(i), PlcValues(i), 192)
 
                 '更新一下值，为PLC中
                 Exit Sub

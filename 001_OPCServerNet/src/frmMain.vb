@@ -86,8 +86,8 @@ Public Class frmMain
             Exit Sub
         End If
 
-        Call RegServer()
-        Call IniServer()
+        If RegServer() = False Then Exit Sub
+        If IniServer() = False Then Exit Sub
         SysReg = True
         If AutoRun <> 0 Then
             Call butStart_Click(Nothing, Nothing)
@@ -111,7 +111,7 @@ Public Class frmMain
     End Sub
     Private Sub frmMain_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         NotifyIcon1.Visible = False
-        Call Tag_Remove(0, TotalCount)
+        If TotalCount > 0 Then Call Tag_Remove(0, TotalCount + 1)
     End Sub
     Private Sub butStart_Click(sender As Object, e As EventArgs) Handles butStart.Click
         Dim b As Boolean
@@ -259,6 +259,8 @@ Public Class frmMain
 
         ' One-based: DM is 1, CIO is 2, EM is 3.
         MemoryArea = cmbDataArea.SelectedIndex + 1
+        ' The last Run's tags, the status tag too, give way to the new ones.
+        If TotalCount > 0 Then Call Tag_Remove(0, TotalCount + 1)
         TotalCount = ReadCnt + WriteCnt
         ReadCount = ReadCnt
         WriteCount = WriteCnt
@@ -514,8 +516,12 @@ Public Class frmMain
         ' Only the Commit button column acts, and only on write rows.
         If (grdData.CurrentCell.ColumnIndex) <> 5 Then Exit Sub
         If (TagOpera(Index) <> 2) Then Exit Sub
-        ' Val turns non-numeric text into 0, and the value must fit a Short (-32768 to 32767).
+        ' Val turns non-numeric text into 0, and a value past a Short (-32768 to 32767) is refused.
         ' Writing it back shows the parsed number in the cell.
+        If (Val(grdData.Rows(Index).Cells(4).Value) < -32768) Or (Val(grdData.Rows(Index).Cells(4).Value) > 32767) Then
+            MsgBox("Value Error，-32768 ~ 32767", MsgBoxStyle.Exclamation, "Commit")
+            Exit Sub
+        End If
         PLCValue = Val(grdData.Rows(Index).Cells(4).Value)
         grdData.Rows(Index).Cells(4).Value = PLCValue
 

@@ -60,18 +60,24 @@ Public Class OperatorTests
         Assert.True(Form.grpPara.Enabled)
 
         ' The next Run links with the PLC that the Setting tab now names, where nothing listens.
-        Assert.Equal("", Run(Form, ClosedPort(), "10", "1", "20", "1"))
+        Assert.Equal("", Run(Form, ClosedPort(), "30", "1", "40", "1"))
         Assert.True(Pump(Function() Form.PlcStatusLabel.Text = "Connection Error!"))
         Assert.False(SysRun)
+        ' The first Run's tags are gone.
+        Assert.Null(ReadTag("DM00010"))
     End Sub
 
     <Fact>
     Public Sub AClientsWriteReachesThePlcThroughAWriteTagOnly()
         Assert.Equal("", Run(Form, Port, "10", "1", "20", "1"))
-        ClientWriteTag("DM00020", 77S)
+        Assert.Equal(0, ClientWriteTag("DM00020", 77S))
         Assert.Equal(77S, PlcValues(1))
         Assert.Equal(77.0, ReadTag("DM00020"))
         Assert.True(Pump(Function() PlcWords(Port, 20, 1)(0) = 77))
+
+        ' A value past a word's range is refused and changes nothing.
+        Assert.NotEqual(0, ClientWriteTag("DM00020", 40000))
+        Assert.Equal(77S, PlcValues(1))
 
         Assert.Equal(0, ClientWriteTag("DM00010", 5S))
         Assert.Equal(0S, PlcValues(0))
@@ -88,6 +94,10 @@ Public Class OperatorTests
         Assert.Equal(0S, PlcValues(0))
         Assert.Equal(123S, PlcValues(1))
         Assert.Equal(123.0, ReadTag("DM00020"))
+
+        Form.grdData.Rows(1).Cells(4).Value = "40000"
+        Assert.Equal("Value Error，-32768 ~ 32767", MsgBoxText(Sub() CallPrivate(Form, "grdData_CellContentClick", Form.grdData, New DataGridViewCellEventArgs(5, 1))))
+        Assert.Equal(123S, PlcValues(1))
     End Sub
 
     <Fact>
