@@ -255,7 +255,7 @@ int ClientAddItem(char *path, char *item)
     pthread_mutex_lock(&lock);
     found = FindName(item) != NULL;
     pthread_mutex_unlock(&lock);
-    if (found || !unknownItemCallback) return found;
+    if (found) return found;
     CopyText(pathBuffer, path, sizeof pathBuffer);
     CopyText(itemBuffer, item, sizeof itemBuffer);
     unknownItemCallback(pathBuffer, itemBuffer);
