@@ -25,7 +25,7 @@ Module Module1
     '读写状态
     Public SysRun As Boolean      '系统启动状态
     Public SysReg As Boolean      '系统注册
-    Public Opera() As String = New String(3) {}   '定义线程控制状态
+    Public Opera(3) As String   '定义线程控制状态
     Public ErrInt As Int32      '操作错误
     Public ErrBol As Boolean     '操作错误布尔变量
 
@@ -69,7 +69,7 @@ Module Module1
         '定义读写变量
         Dim rget(ReadCount - 1) As Int16
         ' A count of 0 gives an upper bound of -1, which is an empty array.
-        Dim wsend1(WriteCount - 1) As Int16
+        Dim wsend(WriteCount - 1) As Int16
 
         ' Stopped first so a slow PLC round trip, plus the 500 ms retry sleeps, cannot start an
         ' overlapping run.
@@ -139,8 +139,8 @@ Module Module1
 
             ' With ReadCount 10 and WriteCount 4, PlcValues(10..13) go to words
             ' WriteAdd..WriteAdd+3.
-            Array.Copy(PlcValues, ReadCount, wsend1, 0, WriteCount) '复制数组
-            SysStatus = PlcConnection.Write(MemoryArea, WriteAdd, WriteCount, wsend1)
+            Array.Copy(PlcValues, ReadCount, wsend, 0, WriteCount) '复制数组
+            SysStatus = PlcConnection.Write(MemoryArea, WriteAdd, WriteCount, wsend)
             If SysStatus Then   '写错误
                 PlcConnection.Close()
                 PlcLink = False     'plc 断开
@@ -202,20 +202,20 @@ Module Module1
 
         Dim TmpInt As Integer
         Dim s As Int16
-        Dim asc52 As Int16
+        Dim DoubleByteCount As Int16
 
         For s = 0 To Len(strString) - 1
             TmpInt = Asc(Mid(strString, (s + 1), 1))
             If TmpInt < 0 Then
-                ByteArray(s + asc52) = Int((65536 + TmpInt) / 256)
-                asc52 = asc52 + 1
-                ByteArray(s + asc52) = Int((65536 + TmpInt) Mod 256)
+                ByteArray(s + DoubleByteCount) = Int((65536 + TmpInt) / 256)
+                DoubleByteCount = DoubleByteCount + 1
+                ByteArray(s + DoubleByteCount) = Int((65536 + TmpInt) Mod 256)
             Else
-                ByteArray(s + asc52) = TmpInt
+                ByteArray(s + DoubleByteCount) = TmpInt
             End If
         Next
 
-        ByteArray(s + asc52) = 0
+        ByteArray(s + DoubleByteCount) = 0
     End Sub
 
     Delegate Sub WriteCallback(ByVal Itemhandle As Int32, <MarshalAs(UnmanagedType.Struct)> ByRef newValue As Object, ByRef DeviceErrInt As Int32)
@@ -239,7 +239,7 @@ Module Module1
                     Exit Sub
                 End Try
                 ' Echoes the stored value back to the tag with quality 192, which is OPC Good.
-                OPC_Server_Net.Module2.UpdateTag(TagHandle(i), PlcValues(i), 192)
+                UpdateTag(TagHandle(i), PlcValues(i), 192)
 
                 '更新一下值，为PLC中
                 Exit Sub
@@ -250,12 +250,12 @@ Module Module1
 
     '更新值
     Public Function UpdateValue(ByVal Index As Int16, ByVal Count As Int16, ByRef Value() As Int16) As Boolean
-        Dim SysStatus As Boolean
+        Dim b As Boolean
 
-        Dim BoolTimestamp As Double
-        SysStatus = OPC_Server_Net.Module2.ConvertVBDateToFileTime1(Now.ToOADate, BoolTimestamp)
+        Dim Timestamp As Double
+        b = ConvertVBDateToFileTime1(Now.ToOADate, Timestamp)
 
-        If SysStatus = False Then
+        If b = False Then
             Return False
         End If
 
@@ -263,9 +263,9 @@ Module Module1
         ' 0.
         For I As Int16 = Index To Count - 1
 
-            SysStatus = OPC_Server_Net.Module2.UpdateTag(TagHandle(I), Value(I), 192)
+            b = UpdateTag(TagHandle(I), Value(I), 192)
             ' The loop stops at the first failure, so later tags keep their previous values.
-            If SysStatus = False Then
+            If b = False Then
                 Return False
             End If
         Next
