@@ -43,10 +43,8 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim p() As Process
         Me.WindowState = FormWindowState.Minimized
         Me.Hide()
-        p = Process.GetProcesses()
         ' This process is counted too, so an upper bound above 0 means another instance is already
         ' running.
         If UBound(Process.GetProcessesByName("Easy OPC Server")) > 0 Then
@@ -500,9 +498,8 @@ Public Class frmMain
                     st = st & timetmp & "min"
                     time = time - timetmp * 60
                 End If
-                timetmp = time \ 1
-                If timetmp > 0 Then
-                    st = st & timetmp & "s"
+                If time > 0 Then
+                    st = st & time & "s"
                 End If
                 tolRunTime.Text = st
             End If
@@ -526,8 +523,6 @@ Public Class frmMain
         grdData.Rows(Index).Cells(4).Value = PLCValue
 
         PlcValues(Index) = PLCValue
-        Dim ClientValue(0) As Short
-        ClientValue(0) = PLCValue
         UpdateTag(TagHandle(Index), PLCValue, &HC0)
 
     End Sub
